@@ -428,14 +428,14 @@ Public Class ObtaRen
             '開始処理
             Try
 
-                Dim strSaveName As String = OBTAREN.ObtaRen.STR_SAVE_NAME2
+                Dim strSaveName As String = Global.OBTAREN.ObtaRen.STR_SAVE_NAME2
                 Select Case f_intPrtOrder
                     Case ENM_PRT_ORDER.PrtShain : strSaveName = strSaveName & "【社員コード順】-" & f_strSyoriYm2
                     Case ENM_PRT_ORDER.PrtSagyo : strSaveName = strSaveName & "【作業日付順】-" & f_strSyoriYm2
                     Case ENM_PRT_ORDER.PrtKoji : strSaveName = strSaveName & "【工事コード順】-" & f_strSyoriYm2
                 End Select
 
-                m_objVbrControl = New CkrVbrControl(OBTAREN.ObtaRen.STR_SAVE_NAME1,
+                m_objVbrControl = New CkrVbrControl(Global.OBTAREN.ObtaRen.STR_SAVE_NAME1,
                                                      strSaveName,
                                                      True) With {
                     .OwnerWindow = Me.OwnerWindow,
@@ -554,14 +554,12 @@ Public Class ObtaRen
                         '社員コード順
                         If intOldShaincd <> tmpPrintData.intSHAINCD Then
                             intOldShaincd = tmpPrintData.intSHAINCD
+                            intOldSagyoday = 0
 
                             clsVbr.SetCellValue(String.Format("**{0}", "SHAINCD"), tmpPrintData.SHAINCD, 0, intMeisaiCnt)
                             clsVbr.SetCellValue(String.Format("**{0}", "SHAINNM"), tmpPrintData.SHAINNM, 0, intMeisaiCnt)
                         End If
 
-                        ' The previous date is not cleared when the employee changes, so a new
-                        ' employee whose first date equals the last entry's date gets no date
-                        ' cell.
                         If intOldSagyoday <> tmpPrintData.intSAGYODAY Then
                             intOldSagyoday = tmpPrintData.intSAGYODAY
 
@@ -575,13 +573,12 @@ Public Class ObtaRen
                         '作業日付順
                         If intOldSagyoday <> tmpPrintData.intSAGYODAY Then
                             intOldSagyoday = tmpPrintData.intSAGYODAY
+                            ' 工事コード 0 (工事外作業) is a real code, so the reset uses -1.
+                            intOldKojiCd = -1
 
                             clsVbr.SetCellValue(String.Format("**{0}", "SAGYODAY"), tmpPrintData.SAGYODAY, 0, intMeisaiCnt)
                         End If
 
-                        ' The construction code is compared independently of the date, so a new
-                        ' date whose first entry has the same code as the previous entry leaves
-                        ' the code cells empty.
                         If intOldKojiCd <> tmpPrintData.intKOJICD Then
                             intOldKojiCd = tmpPrintData.intKOJICD
 
@@ -596,14 +593,12 @@ Public Class ObtaRen
                         '工事コード順
                         If intOldKojiCd <> tmpPrintData.intKOJICD Then
                             intOldKojiCd = tmpPrintData.intKOJICD
+                            intOldSagyoday = 0
 
                             clsVbr.SetCellValue(String.Format("**{0}", "KOJICD"), tmpPrintData.KOJICD, 0, intMeisaiCnt)
                             clsVbr.SetCellValue(String.Format("**{0}", "KOJINM"), tmpPrintData.KOJINM, 0, intMeisaiCnt)
                         End If
 
-                        ' The date is compared independently of the construction code, so a new
-                        ' code whose first entry has the same date as the previous entry leaves
-                        ' the date cell empty.
                         If intOldSagyoday <> tmpPrintData.intSAGYODAY Then
                             intOldSagyoday = tmpPrintData.intSAGYODAY
 
