@@ -18,11 +18,8 @@ Namespace CKRBASELIBRARY
             If(Environment.GetEnvironmentVariable("OBTAREN_CONNECTION_COM"), DEFAULT_CONNECTION)
 
         ''' <summary>The database that ConnectionStringCom opens.</summary>
-        Public Shared ReadOnly Property InitialDatabaseCom As String
-            Get
-                Return CStr(New DbConnectionStringBuilder With {.ConnectionString = ConnectionStringCom}("Database"))
-            End Get
-        End Property
+        Public Shared ReadOnly Property InitialDatabaseCom As String =
+            CStr(New DbConnectionStringBuilder With {.ConnectionString = ConnectionStringCom}("Database"))
 
     End Class
 
