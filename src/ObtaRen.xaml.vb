@@ -202,7 +202,7 @@ Public Class ObtaRen
             ' f_intSyoriYm holds yyyymm from SF001, and multiplying by 100 and adding 1 gives the
             ' first day of that month. For example, 202404 becomes 20240401, which is then
             ' formatted as an era date for file names and page headers.
-            f_strSyoriYm2 = CkrFunc.ConvertDate.convertEra(CType(CType(f_intSyoriYm * 100, Long) + CType(1, Long), Integer), CkrDefinition.ENM_GNEGO_CONV.Gneng_nn年mm月dd日, f_clsConCmn)
+            f_strSyoriYm2 = CkrFunc.ConvertDate.convertEra(f_intSyoriYm * 100 + 1, CkrDefinition.ENM_GNEGO_CONV.Gneng_nn年mm月dd日, f_clsConCmn)
 
         Catch ex As Exception
             Call CkrMessage.ShowErrorMessage(ex, "")
@@ -653,7 +653,7 @@ Public Class ObtaRen
         strHead = String.Format("{0} 頁", intPageCnt)
         ' The print date is today's date, not the processing month. In a custom format, "/" is the
         ' current culture's date separator.
-        strYMD = String.Format("{0}", Date.Now.ToString("yyyy/MM/dd"))
+        strYMD = Date.Now.ToString("yyyy/MM/dd")
         ' 会社名
         m_clsVbRepCtrl.SetCellValue("**COMPNM", f_strCompNm)
         ' ページ
