@@ -20,8 +20,8 @@ Public Class ObtaRen
     Public Const KYS_MSG_SAGYOAYRANGEERR As String = "作業日付の下限が上限を上回っています。"
 
     ''' <summary>
-    ''' Values 1 to 3 are also matched as literals in XlsPrintSub and bound to the radio buttons in
-    ''' the XAML, so renumbering them breaks the sheet selection and the Excel break keys.
+    ''' Bound to the radio buttons in the XAML; XlsPrintSub picks the sheet and the Excel break keys
+    ''' by these members.
     ''' </summary>
     Public Enum ENM_PRT_ORDER As Integer
 
@@ -52,9 +52,6 @@ Public Class ObtaRen
 
     End Enum
 
-    ''' <summary>
-    ''' TaishokNo is tested as the literal 2 in MakePrintdata.
-    ''' </summary>
     Public Enum ENM_TAISHOK_KBN As Integer
 
         ''' <summary>退職者を印刷する</summary>
@@ -413,7 +410,7 @@ Public Class ObtaRen
             Me.Cursor = System.Windows.Input.Cursors.Wait
 
             ' JikanKbn must be loaded before MakePrintdata, which formats the times with it.
-            If GetJikanKbn() <> 0 Then
+            If GetJikanKbn() <> KYS_RTN_NORMAL Then
                 Return False
             End If
 
@@ -505,16 +502,16 @@ Public Class ObtaRen
             '印刷順によって処理判定
             Select Case f_intPrtOrder
 
-                ' The literals match ENM_PRT_ORDER; any other value starts no page.
-                Case 1
+                ' Any other value starts no page.
+                Case ENM_PRT_ORDER.PrtShain
                     '社員コード順
                     clsVbr.PageStart("Sheet1", "1")
 
-                Case 2
+                Case ENM_PRT_ORDER.PrtSagyo
                     '作業日付順
                     clsVbr.PageStart("Sheet2", "1")
 
-                Case 3
+                Case ENM_PRT_ORDER.PrtKoji
                     '工事コード順
                     clsVbr.PageStart("Sheet3", "1")
 
@@ -550,7 +547,7 @@ Public Class ObtaRen
                 End If
 
                 Select Case f_intPrtOrder
-                    Case 1
+                    Case ENM_PRT_ORDER.PrtShain
                         '社員コード順
                         If intOldShaincd <> tmpPrintData.intSHAINCD Then
                             intOldShaincd = tmpPrintData.intSHAINCD
@@ -569,7 +566,7 @@ Public Class ObtaRen
                         clsVbr.SetCellValue(String.Format("**{0}", "KOJICD"), tmpPrintData.KOJICD, 0, intMeisaiCnt)
                         clsVbr.SetCellValue(String.Format("**{0}", "KOJINM"), tmpPrintData.KOJINM, 0, intMeisaiCnt)
 
-                    Case 2
+                    Case ENM_PRT_ORDER.PrtSagyo
                         '作業日付順
                         If intOldSagyoday <> tmpPrintData.intSAGYODAY Then
                             intOldSagyoday = tmpPrintData.intSAGYODAY
@@ -589,7 +586,7 @@ Public Class ObtaRen
                         clsVbr.SetCellValue(String.Format("**{0}", "SHAINCD"), tmpPrintData.SHAINCD, 0, intMeisaiCnt)
                         clsVbr.SetCellValue(String.Format("**{0}", "SHAINNM"), tmpPrintData.SHAINNM, 0, intMeisaiCnt)
 
-                    Case 3
+                    Case ENM_PRT_ORDER.PrtKoji
                         '工事コード順
                         If intOldKojiCd <> tmpPrintData.intKOJICD Then
                             intOldKojiCd = tmpPrintData.intKOJICD
@@ -685,7 +682,7 @@ Public Class ObtaRen
             ' one default name.
             strCsvFileName = STR_SAVE_NAME3 & f_strSyoriYm2
 
-            If GetJikanKbn() <> 0 Then
+            If GetJikanKbn() <> KYS_RTN_NORMAL Then
                 Return False
             End If
 
@@ -959,7 +956,7 @@ Public Class ObtaRen
             .AppendLine(String.Format("WHERE SF600.会社コード = {0} ", f_intCompCd))
             .AppendLine(String.Format("AND SF600.処理月数 = {0} ", f_intShoriMonth))
             ' With TaishokNo, employees whose 就労状況 is 2 are left out.
-            If f_intTaishokKbn = 2 Then
+            If f_intTaishokKbn = ENM_TAISHOK_KBN.TaishokNo Then
                 .AppendLine(String.Format("AND SF200.就労状況 <> {0} ", 2))
             End If
             ' AppendFormat adds no line break, so these four conditions run together on one line,
@@ -1133,10 +1130,10 @@ Public Class ObtaRen
             JikanKbn = CkrFunc.CnvCInt(f_clsConKyu.ExecuteScaler(sbSql.ToString), 0)
         Catch ex As Exception
             Call CkrMessage.ShowErrorMessage(ex, "")
-            Return -1
+            Return KYS_RTN_ERROR
         End Try
 
-        Return 0
+        Return KYS_RTN_NORMAL
     End Function
 
 End Class
