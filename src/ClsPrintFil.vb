@@ -166,7 +166,7 @@ Public Class ClsPrintFil
     End Property
     Private _ToDenNo As Integer
 
-    Public Sub New(ByVal intCompCd As Integer, ByVal intSyoriTuki As Integer, ByVal intNippoStcYmd As Integer, ByVal intNippoEndYmd As Integer)
+    Public Sub New(ByVal intCompCd As Integer, ByVal intSyoriTuki As Integer, ByVal intNippoStartYmd As Integer, ByVal intNippoEndYmd As Integer)
         ' CompCd and SyoriTuki must be set before the employee bounds, because GetShainName reads
         ' them in its query.
         Me.CompCd = intCompCd
@@ -180,10 +180,10 @@ Public Class ClsPrintFil
         ' The start date moves back one month, where (value Mod 10000) \ 100 takes the month
         ' digits of yyyymmdd. In January, 20240115 - 8900 = 20231215; otherwise, 20240315 - 100 =
         ' 20240215.
-        If ((intNippoStcYmd Mod 10000) \ 100) = 1 Then
-            Me.NippoStartYmd = intNippoStcYmd - 8900
+        If ((intNippoStartYmd Mod 10000) \ 100) = 1 Then
+            Me.NippoStartYmd = intNippoStartYmd - 8900
         Else
-            Me.NippoStartYmd = intNippoStcYmd - 100
+            Me.NippoStartYmd = intNippoStartYmd - 100
         End If
         Me.NippoEndYmd = intNippoEndYmd
         ' The initial slip range also takes in negative slip numbers.

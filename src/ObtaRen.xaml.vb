@@ -17,7 +17,7 @@ Public Class ObtaRen
     Private Const KYS_RTN_ERROR As Integer = -1
 
     Public Const KYS_MSG_DENNORANGEERR As String = "伝票Noの下限が上限を上回っています。"
-    Public Const KYS_MSG_SAGYOAYRANGEERR As String = "作業日付の下限が上限を上回っています。"
+    Public Const KYS_MSG_SAGYODAYRANGEERR As String = "作業日付の下限が上限を上回っています。"
 
     ''' <summary>
     ''' Bound to the radio buttons in the XAML; XlsPrintSub picks the sheet and the Excel break keys
@@ -353,7 +353,7 @@ Public Class ObtaRen
             Return False
         ElseIf f_clsPrintFil.NippoStartYmd > f_clsPrintFil.NippoEndYmd Then
             Call xtxtNippoStartYmd.Focus()
-            Call CkrMessage.ShowInfomation(KYS_MSG_SAGYOAYRANGEERR)
+            Call CkrMessage.ShowInfomation(KYS_MSG_SAGYODAYRANGEERR)
             Return False
         End If
 
