@@ -215,7 +215,7 @@ Public Class ClsPrintFil
         ' An error is shown to the user and yields an empty name, so the property setter still
         ' completes.
         Try
-            Dim conn As New DataConnection(CKRConnectionInfo.ConnectionStringKyu)
+            Dim conn As New DataConnection(CkrConnectionInfo.ConnectionStringKyu)
             Dim sqlstr = "select 社員名 from SF200 where 会社コード = {0} AND 処理月数 = {1} AND 社員コード={2}"
             Dim sql As String = String.Format(sqlstr, Me.CompCd, Me.SyoriTuki, ShainCode)
             Return CkrFunc.CnvCStr(conn.ExecuteScaler(sql), "")
@@ -233,7 +233,7 @@ Public Class ClsPrintFil
     Private Function GetKojiName(KojiCode As Integer) As String
 
         Try
-            Dim conn As New DataConnection(CKRConnectionInfo.ConnectionStringCom)
+            Dim conn As New DataConnection(CkrConnectionInfo.ConnectionStringCom)
             Dim sqlstr = "select 工事名 from KF22 where 工事コード = {0}"
             Dim sql As String = String.Format(sqlstr, KojiCode)
             Return CkrFunc.CnvCStr(conn.ExecuteScaler(sql), "")
