@@ -425,14 +425,14 @@ Public Class ObtaRen
             '開始処理
             Try
 
-                Dim strSaveName As String = Global.OBTAREN.ObtaRen.STR_SAVE_NAME2
+                Dim strSaveName As String = STR_SAVE_NAME2
                 Select Case f_intPrtOrder
                     Case ENM_PRT_ORDER.PrtShain : strSaveName = strSaveName & "【社員コード順】-" & f_strSyoriYm2
                     Case ENM_PRT_ORDER.PrtSagyo : strSaveName = strSaveName & "【作業日付順】-" & f_strSyoriYm2
                     Case ENM_PRT_ORDER.PrtKoji : strSaveName = strSaveName & "【工事コード順】-" & f_strSyoriYm2
                 End Select
 
-                m_objVbrControl = New CkrVbrControl(Global.OBTAREN.ObtaRen.STR_SAVE_NAME1,
+                m_objVbrControl = New CkrVbrControl(STR_SAVE_NAME1,
                                                      strSaveName,
                                                      True) With {
                     .OwnerWindow = Me.OwnerWindow,
